@@ -34,6 +34,11 @@ Public Class frmMain
             For Each menuItem In mnuMenu.MenuItems
                 menuItem.Enabled = blnInputActive
             Next
+            ' Get List and Put List stay disabled while no UserID is linked.
+            If Me.strUserID.Equals(Guid.Empty) Then
+                mnuGetList.Enabled = False
+                mnuPutList.Enabled = False
+            End If
         End Set
     End Property
 
@@ -353,7 +358,9 @@ Public Class frmMain
 
     Private Sub lstReminderList_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstReminderList.SelectedIndexChanged
         ' Texts longer than 18 characters are shown whole in the overlay panel.
-        If Not Me.lstReminderList.FocusedItem.Text Is Nothing AndAlso _
+        ' Removing or clearing the focused row leaves no FocusedItem.
+        If Not Me.lstReminderList.FocusedItem Is Nothing AndAlso _
+        Not Me.lstReminderList.FocusedItem.Text Is Nothing AndAlso _
         Me.lstReminderList.FocusedItem.Text.Length > 18 Then
             Me.lblZoom.Text = Me.lstReminderList.FocusedItem.Text
             Me.pnlZoom.Visible = True
