@@ -90,7 +90,7 @@ Public MustInherit Class XMLDataProviderBase
         Get
             'Should take care of an autoload if value has not allready been read!
             If (xmlDataSource Is Nothing) Then
-                DataSource = New XmlDocument
+                Me.DataSource = New XmlDocument
                 Load()
             End If
             Return xmlDataSource
