@@ -9,7 +9,7 @@ Imports System.Text
 Imports System.Xml
 
 Public Module ReminderListServer
-    Public Const DefaultPort As Integer = 8731
+    Private Const DefaultPort As Integer = 8731
     Private Const ServiceNamespace As String = "http://ReminderList.Gartenex.Com/Interfaces/WebService/ReminderList"
     Private Const SoapNamespace As String = "http://schemas.xmlsoap.org/soap/envelope/"
     Private ReadOnly Data As New XmlDocument
