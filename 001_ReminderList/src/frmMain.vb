@@ -103,6 +103,8 @@ Public Class frmMain
                 Try
                     Me.strUserID = New Guid(CStr(x.GetValue("UserID")))
                 Catch exp As Exception
+                Finally
+                    If Not x Is Nothing Then x.Close()
                 End Try
             End If
             Return Me.strUserID
@@ -112,9 +114,10 @@ Public Class frmMain
             Try
                 Dim objReg As New Registry()
                 ' The key is created first so that the writable open finds it.
-                Registry.LocalMachine.CreateSubKey("SOFTWARE\Gartenex\ReminderList")
+                Registry.LocalMachine.CreateSubKey("SOFTWARE\Gartenex\ReminderList").Close()
                 Dim y As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Gartenex\ReminderList", True)
                 y.SetValue("UserID", Value.ToString())
+                y.Close()
             Catch exp As Exception
             End Try
         End Set

@@ -34,7 +34,11 @@ Public Class Crypto
 #Region " String Encryption using .NET support"
     Function EncryptString(ByVal StringToEncrypt As String, ByVal Key() As Byte, ByVal IV() As Byte) As String
         Dim bytes() As Byte = TextEncoding.GetBytes(StringToEncrypt)
-        Dim strEncrypted As String = BytesToString(Encrypt(bytes, Key, IV))
+        'The cipher bytes are carried as UTF-16 code units as they are: decoding them would alter unpaired surrogates
+        Dim bytEncrypted() As Byte = Encrypt(bytes, Key, IV)
+        Dim chrEncrypted(bytEncrypted.Length \ 2 - 1) As Char
+        Buffer.BlockCopy(bytEncrypted, 0, chrEncrypted, 0, bytEncrypted.Length)
+        Dim strEncrypted As String = New String(chrEncrypted)
         Return strEncrypted
     End Function
     Function Encrypt(ByVal BytesToEncrypt() As Byte, ByVal Key() As Byte, ByVal IV() As Byte) As Byte()
@@ -45,7 +49,8 @@ Public Class Crypto
         Return myDES.EncryptValue(BytesToEncrypt)
     End Function
     Function DecryptString(ByVal StringToDecrypt As String, ByVal Key() As Byte, ByVal IV() As Byte) As String
-        Dim bytes() As Byte = TextEncoding.GetBytes(StringToDecrypt)
+        Dim bytes(StringToDecrypt.Length * 2 - 1) As Byte
+        Buffer.BlockCopy(StringToDecrypt.ToCharArray(), 0, bytes, 0, bytes.Length)
         Dim strEncrypted As String = BytesToString(Decrypt(bytes, Key, IV))
         Return strEncrypted
     End Function

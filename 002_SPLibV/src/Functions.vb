@@ -107,6 +107,8 @@ Public Class Functions
                 Return CStr(rk.GetValue(SettingName))
             Catch
                 Return ""
+            Finally
+                If Not rk Is Nothing Then rk.Close()
             End Try
         End Function
 
@@ -122,12 +124,13 @@ Public Class Functions
 
                 'Does it exist at all
                 If rk Is Nothing Then
-                    OpenNETCF.Win32.Registry.LocalMachine.CreateSubKey(strParent)
+                    OpenNETCF.Win32.Registry.LocalMachine.CreateSubKey(strParent).Close()
                     rk = OpenNETCF.Win32.Registry.LocalMachine.OpenSubKey(strParent, True)
                 End If
 
                 'Set it
                 rk.SetValue(SettingName, SettingValue.ToString)
+                rk.Close()
             Catch
             End Try
         End Sub

@@ -131,8 +131,9 @@ Public MustInherit Class XMLDataProviderBase
             DoLoad()
         Catch ex As Exception
             Reset()
+        Finally
+            LoadInProgress = False
         End Try
-        LoadInProgress = False
     End Sub
     Sub Save()
         SaveInProgress = True
@@ -142,9 +143,11 @@ Public MustInherit Class XMLDataProviderBase
         Dim bolHasChangesCached As Boolean = HasChanges
         HasChanges = False
 
-        DoSave()
-
-        SaveInProgress = False
+        Try
+            DoSave()
+        Finally
+            SaveInProgress = False
+        End Try
 
         'Notify outside listenere
         'Respond only in case there is a real file change response

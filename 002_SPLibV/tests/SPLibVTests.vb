@@ -36,6 +36,7 @@ Public Class SPLibVTests
         Assert.NotEqual("Milk and eggs", crypto.DecryptStringFromBase64(encrypted, crypto.PasswordFillOutKey, crypto.PrivateIV))
         ' MD5 of the text's UTF-16 bytes, the library's TextEncoding.
         Assert.Equal("ce1473cf80c6b3fda8e3dfc006adc315", crypto.MD5Hash("abc"))
+        Assert.Equal("Milk", crypto.DecryptString(crypto.EncryptString("Milk", crypto.PrivateKey, crypto.PrivateIV), crypto.PrivateKey, crypto.PrivateIV))
     End Sub
 
     <Fact>
@@ -46,6 +47,12 @@ Public Class SPLibVTests
         Assert.Equal(FirstList, list.DataSource.OuterXml)
         Assert.True(System.IO.File.Exists(file))
 
+        ' Saving into a missing folder fails once; a later change is still saved.
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Dim unsaved As New ListFile(Path.Combine(folder, "List.xml"))
+        Assert.ThrowsAny(Of IOException)(Function() unsaved.DataSource)
+        Directory.CreateDirectory(folder)
+        unsaved.DataSource.DocumentElement.FirstChild.InnerText = "Tea"
         list.DataSource.DocumentElement.FirstChild.InnerText = "Bread"
         Assert.Equal(0, list.Updates)
         Dim until As Date = Date.Now.AddSeconds(4)
@@ -55,6 +62,7 @@ Public Class SPLibVTests
         Loop
         Assert.Equal(1, list.Updates)
         Assert.Equal("<List><Item>Bread</Item></List>", New ListFile(file).DataSource.OuterXml)
+        Assert.Equal("<List><Item>Tea</Item></List>", New ListFile(Path.Combine(folder, "List.xml")).DataSource.OuterXml)
 
         System.IO.File.WriteAllText(file, "<List><Item>")
         Assert.Equal(FirstList, New ListFile(file).DataSource.OuterXml)

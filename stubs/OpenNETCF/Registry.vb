@@ -38,6 +38,10 @@ Namespace Win32
         Public Sub SetValue(ByVal Name As String, ByVal Value As Object)
             objKey.SetValue(Name, Value)
         End Sub
+
+        Public Sub Close()
+            objKey.Close()
+        End Sub
     End Class
 
 End Namespace
