@@ -35,7 +35,7 @@ Public Class frmMain
                 menuItem.Enabled = blnInputActive
             Next
             ' Get List and Put List stay disabled while no UserID is linked.
-            If Me.strUserID.Equals(Guid.Empty) Then
+            If Me.guidUserID.Equals(Guid.Empty) Then
                 mnuGetList.Enabled = False
                 mnuPutList.Enabled = False
             End If
@@ -91,33 +91,31 @@ Public Class frmMain
         End Get
     End Property
 
-    Private strUserID As Guid
+    Private guidUserID As Guid
 
     Private Property UserID() As Guid
         Get
             ' Guid.Empty means no link is loaded, so the registry is read again on each access
             ' until a value is found. A missing key or value leaves it Empty.
-            If Me.strUserID.Equals(Guid.Empty) Then
-                Dim objReg As New Registry()
-                Dim x As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Gartenex\ReminderList")
+            If Me.guidUserID.Equals(Guid.Empty) Then
+                Dim objRegKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Gartenex\ReminderList")
                 Try
-                    Me.strUserID = New Guid(CStr(x.GetValue("UserID")))
+                    Me.guidUserID = New Guid(CStr(objRegKey.GetValue("UserID")))
                 Catch exp As Exception
                 Finally
-                    If Not x Is Nothing Then x.Close()
+                    If Not objRegKey Is Nothing Then objRegKey.Close()
                 End Try
             End If
-            Return Me.strUserID
+            Return Me.guidUserID
         End Get
         Set(ByVal Value As Guid)
-            Me.strUserID = Value
+            Me.guidUserID = Value
             Try
-                Dim objReg As New Registry()
                 ' The key is created first so that the writable open finds it.
                 Registry.LocalMachine.CreateSubKey("SOFTWARE\Gartenex\ReminderList").Close()
-                Dim y As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Gartenex\ReminderList", True)
-                y.SetValue("UserID", Value.ToString())
-                y.Close()
+                Dim objRegKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Gartenex\ReminderList", True)
+                objRegKey.SetValue("UserID", Value.ToString())
+                objRegKey.Close()
             Catch exp As Exception
             End Try
         End Set
@@ -201,9 +199,9 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuPutList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPutList.Click
-        Dim xxa As ReminderListItem()
-        Dim z As Integer
-        Dim k As Integer = 0
+        Dim arrCheckedItems As ReminderListItem()
+        Dim intCheckedCount As Integer
+        Dim intCheckedIndex As Integer = 0
         Dim intFocusedItemNr As Integer
         InputActive = False
         Try
@@ -214,23 +212,23 @@ Public Class frmMain
             End Try
             For i As Integer = Me.lstReminderList.Items.Count - 1 To 0 Step -1
                 If Me.lstReminderList.Items(i).Checked Then
-                    z = z + 1
+                    intCheckedCount = intCheckedCount + 1
                 End If
             Next
-            If z > 0 Then
-                ReDim xxa(z - 1)
+            If intCheckedCount > 0 Then
+                ReDim arrCheckedItems(intCheckedCount - 1)
                 For i As Integer = Me.lstReminderList.Items.Count - 1 To 0 Step -1
                     If Me.lstReminderList.Items(i).Checked Then
                         ' Row i maps to ReminderListItems(i) because mnuGetList_Click adds rows in
                         ' array order. The server gets the items in reverse list order.
-                        xxa(k) = Me.ReminderListItems(i)
-                        k += 1
+                        arrCheckedItems(intCheckedIndex) = Me.ReminderListItems(i)
+                        intCheckedIndex += 1
                     End If
                 Next
                 ' The server delete runs before any local removal, so on a failure the list and
                 ' array stay as they were.
                 Try
-                    RLS.DeleteItemsFromReminderList(xxa)
+                    RLS.DeleteItemsFromReminderList(arrCheckedItems)
                 Catch exp As Exception
                     Me.ShowCommError()
                     InputActive = True
@@ -305,8 +303,8 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelp.Click
-        Dim x As New frmHelp
-        x.Show()
+        Dim objHelp As New frmHelp
+        objHelp.Show()
     End Sub
 
     Private Sub mnuDisconnectPhone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDisconnectPhone.Click
@@ -326,8 +324,8 @@ Public Class frmMain
 
     Private Sub mnuCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
-            Me.strUserID = RLS.GetUserIDFromTempID(12345)
-            MsgBox("UserID: " & Me.strUserID.ToString())
+            Me.guidUserID = RLS.GetUserIDFromTempID(12345)
+            MsgBox("UserID: " & Me.guidUserID.ToString())
         Catch exp As Exception
             MsgBox("Exception: " & exp.Message)
         End Try
