@@ -2,8 +2,8 @@ Imports OpenNETCF.Security.Cryptography
 
 Public Class Crypto
     'Default IV and Key
-    Private strPrivateIV() As Byte
-    Private strPrivateKey() As Byte
+    Private bytPrivateIV() As Byte
+    Private bytPrivateKey() As Byte
 
     Public ReadOnly Property PrivateKey() As Byte()
         Get
@@ -38,8 +38,7 @@ Public Class Crypto
         Dim bytEncrypted() As Byte = Encrypt(bytes, Key, IV)
         Dim chrEncrypted(bytEncrypted.Length \ 2 - 1) As Char
         Buffer.BlockCopy(bytEncrypted, 0, chrEncrypted, 0, bytEncrypted.Length)
-        Dim strEncrypted As String = New String(chrEncrypted)
-        Return strEncrypted
+        Return New String(chrEncrypted)
     End Function
     Function Encrypt(ByVal BytesToEncrypt() As Byte, ByVal Key() As Byte, ByVal IV() As Byte) As Byte()
         Dim myDES As New TripleDESCryptoServiceProvider
@@ -51,8 +50,7 @@ Public Class Crypto
     Function DecryptString(ByVal StringToDecrypt As String, ByVal Key() As Byte, ByVal IV() As Byte) As String
         Dim bytes(StringToDecrypt.Length * 2 - 1) As Byte
         Buffer.BlockCopy(StringToDecrypt.ToCharArray(), 0, bytes, 0, bytes.Length)
-        Dim strEncrypted As String = BytesToString(Decrypt(bytes, Key, IV))
-        Return strEncrypted
+        Return BytesToString(Decrypt(bytes, Key, IV))
     End Function
     Function Decrypt(ByVal BytesToDecrypt() As Byte, ByVal Key() As Byte, ByVal IV() As Byte) As Byte()
         Dim myDES As New TripleDESCryptoServiceProvider

@@ -5,9 +5,7 @@ Public Class Functions
 
 #Region " Time support "
     Function TimeElapsedString(ByVal TimeElapsed As Date) As String
-        Dim str As String
-        str = TimeElapsed.Hour & ":" & MinDigits(TimeElapsed.Minute) & ":" & MinDigits(TimeElapsed.Second) & ":" & MinDigits(TimeElapsed.Millisecond, 3)
-        Return str
+        Return TimeElapsed.Hour & ":" & MinDigits(TimeElapsed.Minute) & ":" & MinDigits(TimeElapsed.Second) & ":" & MinDigits(TimeElapsed.Millisecond, 3)
     End Function
     Function MinDigits(ByVal Number As Int32, Optional ByVal Digits As Int32 = 2) As String
         Return Number.ToString.PadLeft(Digits, "0"c)
@@ -41,10 +39,10 @@ Public Class Functions
         End If
 
         Dim fs As New FileStream(FilePath, FileMode.Create)
-        Dim sr As New StreamWriter(fs)
-        sr.Write(FileContent)
-        sr.Close()
-        sr = Nothing
+        Dim sw As New StreamWriter(fs)
+        sw.Write(FileContent)
+        sw.Close()
+        sw = Nothing
         fs = Nothing
     End Sub
 
@@ -53,8 +51,7 @@ Public Class Functions
         Return Text.Replace(vbTab, "")
     End Function
     Function NewGuid() As Guid
-        Dim g As New Guid(OpenNETCF.GuidEx.NewGuid().ToByteArray)
-        Return g
+        Return OpenNETCF.GuidEx.NewGuid()
     End Function
     Function ReadHelpFile(ByVal FileName As String, ByVal ParamArray Replacements As String()) As String
         Dim strHelp As String = ReadTextFile(Path.Combine(GetAppDir, FileName))
@@ -98,7 +95,6 @@ Public Class Functions
                 strParent &= "\" & Section
             End If
 
-            Dim r As New OpenNETCF.Win32.Registry()
             Dim rk As OpenNETCF.Win32.RegistryKey = _
                         OpenNETCF.Win32.Registry.LocalMachine. _
                         OpenSubKey(strParent)
@@ -119,7 +115,6 @@ Public Class Functions
                     strParent &= "\" & Section
                 End If
 
-                Dim r As New OpenNETCF.Win32.Registry()
                 Dim rk As OpenNETCF.Win32.RegistryKey = OpenNETCF.Win32.Registry.LocalMachine.OpenSubKey(strParent, True)
 
                 'Does it exist at all
@@ -129,7 +124,7 @@ Public Class Functions
                 End If
 
                 'Set it
-                rk.SetValue(SettingName, SettingValue.ToString)
+                rk.SetValue(SettingName, SettingValue)
                 rk.Close()
             Catch
             End Try
